@@ -240,8 +240,8 @@ Module modLoadSave
         ' and this jumps to RemEnd, which is how the scan normally finishes.
         On Error GoTo RemEnd
 
-        Dim i As Byte = 0
-        Dim j As Byte = 1
+        Dim i As Integer = 0
+        Dim j As Integer = 1
         Dim curr, nextt, DupesFound, LT As String
 
         ' Count before any removal, used for the total. Example: a, a, b gives 3 here and 2
