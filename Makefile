@@ -8,7 +8,7 @@ stubs/libkernel32.so: stubs/kernel32.c
 
 test: stubs/libkernel32.so
 	dotnet build example
-	xvfb-run -a dotnet test tests
+	timeout 10m xvfb-run -a dotnet test tests
 
 run: stubs/libkernel32.so
 	dotnet build example
