@@ -39,7 +39,9 @@ int GetPrivateProfileString(const char *section, const char *key, const char *de
     const char *value = iniparser_getstring(d, name, def);
     int copied = 0;
     if (size > 0) {
-        copied = strlen(value) < (size_t)size ? (int)strlen(value) : size - 1;
+        copied = (int)strlen(value);
+        if (copied >= size)
+            copied = size - 1;
         memcpy(buffer, value, copied);
         buffer[copied] = '\0';
     }
