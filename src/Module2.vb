@@ -24,15 +24,13 @@ ByVal lpFileName As String) As Integer
     ByVal iKeyName As String, _
     ByVal iFileName As String) As Object
 
-        Dim result As Integer
-
         Try
             ' The buffer holds 1024 characters, so a longer value comes back cut to 1023.
             Dim sMessage As New StringBuilder(1024)
             Dim sDefault As String = ""
             ' A missing section, key or file yields the empty default, so callers cannot tell an
             ' absent value from a blank one.
-            result = GetPrivateProfileString(iSection, iKeyName, sDefault, sMessage, sMessage.Capacity, iFileName)
+            GetPrivateProfileString(iSection, iKeyName, sDefault, sMessage, sMessage.Capacity, iFileName)
             ReadINI = sMessage.ToString
 
         Catch ex As Exception
@@ -47,8 +45,7 @@ ByVal lpFileName As String) As Integer
     ByVal iFileName As String)
 
         Try
-            Dim wr_value As String
-            wr_value = WritePrivateProfileString(iSection, iKeyName, iNewString, iFileName)
+            WritePrivateProfileString(iSection, iKeyName, iNewString, iFileName)
 
         Catch ex As Exception
             MsgBox(ex.Message)

@@ -174,7 +174,6 @@ Module modLoadSave
 
     Public Sub SFDSaveListBox(ByVal Listbox As ListBox, ByVal AppendTo As Boolean)
         Dim SFD As New SaveFileDialog
-        Dim Message As String = Listbox.Text
         Try
             SFD.Title = "Save List"
             SFD.Filter = "Text File | *.txt"
