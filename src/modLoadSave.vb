@@ -108,11 +108,11 @@ Module modLoadSave
 
     Public Sub SaveTextBox(ByVal TextBox As TextBox, ByVal FileName As String, ByVal FileType As String, ByVal Append As Boolean)
         Dim Message As String = TextBox.Text
-        Dim FileData As String
+        Dim FilePath As String
         Try
-            FileData = System.Windows.Forms.Application.StartupPath & "\" & FileName & FileType
+            FilePath = System.Windows.Forms.Application.StartupPath & "\" & FileName & FileType
             ' With Append True the text is added to the end with no separator.
-            My.Computer.FileSystem.WriteAllText(FileData, Message, Append)
+            My.Computer.FileSystem.WriteAllText(FilePath, Message, Append)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Save Error")
         End Try
@@ -124,9 +124,9 @@ Module modLoadSave
             SFD.Title = "Save RichText."
             SFD.Filter = "Text File | *.txt"
             If SFD.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                Dim FileData As String = SFD.FileName
+                Dim FilePath As String = SFD.FileName
                 ' PlainText drops all formatting, so only the characters are written.
-                RTB.SaveFile(FileData, RichTextBoxStreamType.PlainText)
+                RTB.SaveFile(FilePath, RichTextBoxStreamType.PlainText)
             End If
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Save Error")
@@ -311,11 +311,11 @@ RemEnd:
             FBD.SelectedPath = "c:\"
             FBD.RootFolder = Environment.SpecialFolder.MyComputer
             If FBD.ShowDialog = Windows.Forms.DialogResult.OK Then
-                Dim FilePath As System.IO.DirectoryInfo
-                FilePath = New IO.DirectoryInfo(FBD.SelectedPath)
+                Dim Folder As System.IO.DirectoryInfo
+                Folder = New IO.DirectoryInfo(FBD.SelectedPath)
                 ' FileType is a search pattern such as *.txt, and only the chosen folder is
                 ' searched, not its subfolders.
-                Dim files As IO.FileInfo() = FilePath.GetFiles(FileType)
+                Dim files As IO.FileInfo() = Folder.GetFiles(FileType)
                 For Each File As IO.FileInfo In files
                     ' Full paths are appended, and existing items stay.
                     Listbox.Items.Add(File.FullName)
